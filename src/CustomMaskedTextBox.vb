@@ -12,7 +12,7 @@ Public Class CustomMaskedTextBox : Implements IEnterToNextControl, IOriginalValu
         InitializeComponent()
 
         ' 初期化処理を InitializeComponent() の後に追加します。
-        _license = LicenseManager.Validate(GetType(CustomDateTimePicker), Me)
+        _license = LicenseManager.Validate(GetType(CustomMaskedTextBox), Me)
     End Sub 'New
 
     Private Sub CustomButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed

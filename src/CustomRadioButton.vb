@@ -60,9 +60,9 @@ Public Class CustomRadioButton : Implements IEnterToNextControl, IOriginalValueC
     ' OriginalValue
     Dim _OriginalValue As Nullable(Of Boolean) = Nothing
     <Browsable(False)> _
-    Public ReadOnly Property OriginalValue() As Nullable(Of Boolean) Implements IOriginalValueChanged.OriginalValue
+    Public ReadOnly Property OriginalValue() As String Implements IOriginalValueChanged.OriginalValue
         Get
-            Return _OriginalValue
+            Return _OriginalValue?.ToString
         End Get
     End Property
 #End Region

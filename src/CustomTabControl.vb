@@ -126,8 +126,9 @@ Public Class CustomTabControl
 
         TabPages.Remove(page)
 
-        ' Turns the visible position into a full index. Example: with B (1) hidden, hiding C at
-        ' visible position 1 in A C D stores 2.
+        ' Turns the visible position into a full index, walking the hidden pages in ascending
+        ' Index order. Example: with B (1) hidden, hiding C at visible position 1 in A C D stores 2.
+        _hidePages.Sort(Function(a, b) a.Index.CompareTo(b.Index))
         For i As Integer = 0 To _hidePages.Count - 1
             If _hidePages(i).Index <= index Then
                 index += 1
