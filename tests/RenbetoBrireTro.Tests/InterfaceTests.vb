@@ -45,26 +45,25 @@ Public Class InterfaceTests
         Dim numeric As New CustomNumericTextBox
         Dim upDown As New CustomNumericUpDown
         Dim radio As New CustomRadioButton
-        Dim cases As New List(Of Tuple(Of CustomInterface.IOriginalValueChanged, String, Action, Action)) From {
-            Tuple.Create(Of CustomInterface.IOriginalValueChanged, String, Action, Action)(masked, "", Sub() masked.Text = "abc", Sub() masked.Text = ""),
-            Tuple.Create(Of CustomInterface.IOriginalValueChanged, String, Action, Action)(numeric, "0", Sub() numeric.Value = 5, Sub() numeric.Value = 0),
-            Tuple.Create(Of CustomInterface.IOriginalValueChanged, String, Action, Action)(upDown, "0", Sub() upDown.Value = 5, Sub() upDown.Value = 0),
-            Tuple.Create(Of CustomInterface.IOriginalValueChanged, String, Action, Action)(radio, "False", Sub() radio.Checked = True, Sub() radio.Checked = False)}
+        Dim check As Action(Of CustomInterface.IOriginalValueChanged, String, Action, Action) =
+            Sub(control, recorded, change, changeBack)
+                Assert.Null(control.OriginalValue)
+                change.Invoke()
+                Assert.False(control.IsOriginalValueChanged)
+                changeBack.Invoke()
+                control.SetOriginalValue()
+                Assert.Equal(recorded, control.OriginalValue)
+                Assert.False(control.IsOriginalValueChanged)
+                change.Invoke()
+                Assert.True(control.IsOriginalValueChanged)
+                changeBack.Invoke()
+                Assert.False(control.IsOriginalValueChanged)
+            End Sub
 
-        For Each c In cases
-            Dim control As CustomInterface.IOriginalValueChanged = c.Item1
-            Assert.Null(control.OriginalValue)
-            c.Item3.Invoke()
-            Assert.False(control.IsOriginalValueChanged)
-            c.Item4.Invoke()
-            control.SetOriginalValue()
-            Assert.Equal(c.Item2, control.OriginalValue)
-            Assert.False(control.IsOriginalValueChanged)
-            c.Item3.Invoke()
-            Assert.True(control.IsOriginalValueChanged)
-            c.Item4.Invoke()
-            Assert.False(control.IsOriginalValueChanged)
-        Next
+        check(masked, "", Sub() masked.Text = "abc", Sub() masked.Text = "")
+        check(numeric, "0", Sub() numeric.Value = 5, Sub() numeric.Value = 0)
+        check(upDown, "0", Sub() upDown.Value = 5, Sub() upDown.Value = 0)
+        check(radio, "False", Sub() radio.Checked = True, Sub() radio.Checked = False)
     End Sub
 
     <Fact>
