@@ -262,7 +262,10 @@ Public Class CustomNumericTextBox : Implements IEnterToNextControl, IOriginalVal
             If String.IsNullOrEmpty(Text) Then
                 Return Decimal.Zero
             End If
-            Return CDec(Text)
+            ' Partly typed text such as "-" alone reads as 0, as FormatText would show it.
+            Dim val As Decimal
+            Decimal.TryParse(Text, val)
+            Return val
         End Get
     End Property
 
@@ -439,8 +442,8 @@ Public Class CustomNumericTextBox : Implements IEnterToNextControl, IOriginalVal
 
     Private Sub OnPaste(ByVal e As EventArgs)
         Dim cb As IDataObject = Clipboard.GetDataObject
-        ' Clipboard content without text is ignored.
-        If Not cb.GetDataPresent(DataFormats.Text) Then
+        ' An empty clipboard, or content without text, is ignored.
+        If cb Is Nothing OrElse Not cb.GetDataPresent(DataFormats.Text) Then
             Exit Sub
         End If
         Dim str As String = cb.GetData(DataFormats.Text).ToString

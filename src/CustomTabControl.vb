@@ -23,6 +23,10 @@ Public Class CustomTabControl
             _license.Dispose()
             _license = Nothing
         End If
+        ' Hidden pages are out of TabPages, so the base does not dispose of them.
+        For Each hp As HideTabPage In _hidePages
+            hp.Page.Dispose()
+        Next
     End Sub
 
 #Region "プロパティ"
@@ -70,7 +74,9 @@ Public Class CustomTabControl
 #Region "メソッド"
     ' OnControlAdded
     Protected Overrides Sub OnControlAdded(ByVal e As System.Windows.Forms.ControlEventArgs)
-        ' Every added control gets the handler. TabPage_Paint casts sender to TabPage.
+        ' Every added control gets the handler once, also when a hidden page is shown again.
+        ' TabPage_Paint casts sender to TabPage.
+        RemoveHandler e.Control.Paint, AddressOf TabPage_Paint
         AddHandler e.Control.Paint, AddressOf TabPage_Paint
         MyBase.OnControlAdded(e)
     End Sub

@@ -29,6 +29,10 @@ Public Class NumericTextBoxTests
             box.SelectAll()
             paste.Invoke(box, {Message.Create(box.Handle, WM_PASTE, IntPtr.Zero, IntPtr.Zero)})
             Assert.Equal("-1234.5", box.Text)
+
+            Clipboard.Clear()
+            paste.Invoke(box, {Message.Create(box.Handle, WM_PASTE, IntPtr.Zero, IntPtr.Zero)})
+            Assert.Equal("-1234.5", box.Text)
         End Using
     End Sub
 
@@ -99,6 +103,11 @@ Public Class NumericTextBoxTests
             Assert.Equal("", nullable.Text)
             Assert.False(notNullable.ValueIsNull)
             Assert.Equal("0", notNullable.Text)
+
+            notNullable.Focus()
+            notNullable.SelectAll()
+            Xdo("type -- -")
+            Assert.Equal(0D, notNullable.Value)
         End Using
     End Sub
 End Class
