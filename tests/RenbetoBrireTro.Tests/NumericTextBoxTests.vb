@@ -19,19 +19,20 @@ Public Class NumericTextBoxTests
     <Fact>
     Public Sub PasteInsertsOnlyNumericCharactersInPlaceOfTheSelection()
         Using box As New CustomNumericTextBox
-            Dim paste As Reflection.MethodInfo = GetType(CustomNumericTextBox).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Dim wndProc As Reflection.MethodInfo = GetType(CustomNumericTextBox).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Dim paste As Action = Sub() wndProc.Invoke(box, {Message.Create(box.Handle, WM_PASTE, IntPtr.Zero, IntPtr.Zero)})
             Clipboard.SetText("-1,234.5円")
             box.SelectAll()
-            paste.Invoke(box, {Message.Create(box.Handle, WM_PASTE, IntPtr.Zero, IntPtr.Zero)})
+            paste()
             Assert.Equal("-1234.5", box.Text)
 
             Clipboard.SetImage(New Bitmap(4, 4))
             box.SelectAll()
-            paste.Invoke(box, {Message.Create(box.Handle, WM_PASTE, IntPtr.Zero, IntPtr.Zero)})
+            paste()
             Assert.Equal("-1234.5", box.Text)
 
             Clipboard.Clear()
-            paste.Invoke(box, {Message.Create(box.Handle, WM_PASTE, IntPtr.Zero, IntPtr.Zero)})
+            paste()
             Assert.Equal("-1234.5", box.Text)
         End Using
     End Sub
