@@ -13,7 +13,7 @@ Public Class CustomNumericTextBox : Implements IEnterToNextControl, IOriginalVal
     ''' Messages with this ID go to OnPaste instead of the base, so pasted text is filtered like
     ''' typed text.
     ''' </summary>
-    Const W_PASTE As Integer = 770 ' &H302
+    Const WM_PASTE As Integer = &H302
 #End Region
 
 #Region "初期化"
@@ -343,18 +343,12 @@ Public Class CustomNumericTextBox : Implements IEnterToNextControl, IOriginalVal
 
 #Region "イベント"
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        Dim flg As Boolean = False
         Select Case m.Msg
-            Case W_PASTE
+            Case WM_PASTE
                 Me.OnPaste(New EventArgs)
-                flg = True
             Case Else
-
+                MyBase.WndProc(m)
         End Select
-
-        If Not flg Then
-            MyBase.WndProc(m)
-        End If
 
     End Sub
 

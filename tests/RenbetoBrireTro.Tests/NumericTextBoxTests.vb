@@ -1,7 +1,7 @@
 Public Class NumericTextBoxTests
     Inherits ControlTest
 
-    Const WM_PASTE As Integer = 770
+    Const WM_PASTE As Integer = &H302
 
     <Fact>
     Public Sub TypedKeysAreFiltered()
