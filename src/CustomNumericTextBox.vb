@@ -201,7 +201,6 @@ Public Class CustomNumericTextBox : Implements IEnterToNextControl, IOriginalVal
     Public Property MinusForeColor() As Color
         Set(ByVal Value As Color)
             _MinusForeColor = Value
-            Dim currentText As String = Me.Text
             FormatText()
         End Set
         Get
