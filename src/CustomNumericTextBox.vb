@@ -485,14 +485,14 @@ Public Class CustomNumericTextBox : Implements IEnterToNextControl, IOriginalVal
             fmtStr = "#,##0"
         End If
 
-        Dim sEx As String = String.Empty
+        Dim decimalFormat As String = String.Empty
         If _DecimalPlaces > 0 Then
             ' Example: 3 places gives ".000", so "#,##0.000" shows 1234.5 as "1,234.500". Extra
             ' decimals are rounded, e.g. 1.7 with 0 places shows "2".
-            sEx = "." & sEx.PadLeft(_DecimalPlaces, "0"c)
+            decimalFormat = "." & decimalFormat.PadLeft(_DecimalPlaces, "0"c)
         End If
 
-        fmtStr = fmtStr & sEx
+        fmtStr = fmtStr & decimalFormat
 
         ' Writes MyBase.Text directly, so neither the range check nor this method runs again.
         MyBase.Text = String.Format("{0:" & fmtStr & "}", Convert.ToDecimal(str))
