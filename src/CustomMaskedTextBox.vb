@@ -15,7 +15,7 @@ Public Class CustomMaskedTextBox : Implements IEnterToNextControl, IOriginalValu
         _license = LicenseManager.Validate(GetType(CustomMaskedTextBox), Me)
     End Sub 'New
 
-    Private Sub CustomButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub CustomMaskedTextBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' Releases the licence obtained in the constructor. The null check means a second Disposed
         ' event does nothing.
         If Not _license Is Nothing Then

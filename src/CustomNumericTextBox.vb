@@ -32,7 +32,7 @@ Public Class CustomNumericTextBox : Implements IEnterToNextControl, IOriginalVal
         Me.Text = "0"
     End Sub
 
-    Private Sub CustomButton_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+    Private Sub CustomNumericTextBox_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
         If Not _license Is Nothing Then
             _license.Dispose()
             _license = Nothing

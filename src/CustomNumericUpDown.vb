@@ -16,7 +16,7 @@ Public Class CustomNumericUpDown : Implements IEnterToNextControl, IOriginalValu
         _license = LicenseManager.Validate(GetType(CustomNumericUpDown), Me)
     End Sub 'New
 
-    Private Sub CustomButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub CustomNumericUpDown_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         If Not _license Is Nothing Then
             _license.Dispose()
             _license = Nothing

@@ -15,7 +15,7 @@ Public Class CustomRadioButton : Implements IEnterToNextControl, IOriginalValueC
         _license = LicenseManager.Validate(GetType(CustomRadioButton), Me)
     End Sub 'New
 
-    Private Sub CustomButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub CustomRadioButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         If Not _license Is Nothing Then
             _license.Dispose()
             _license = Nothing

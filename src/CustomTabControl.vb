@@ -18,7 +18,7 @@ Public Class CustomTabControl
         _license = LicenseManager.Validate(GetType(CustomTabControl), Me)
     End Sub 'New
 
-    Private Sub CustomButton_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub CustomTabControl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         If Not _license Is Nothing Then
             _license.Dispose()
             _license = Nothing
