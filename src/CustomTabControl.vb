@@ -37,7 +37,7 @@ Public Class CustomTabControl
         End Get
     End Property
 
-    ' Pages
+    ' VisibleTabPage
     Default Public Property VisibleTabPage(ByVal page As TabPage) As Boolean
         Set(ByVal value As Boolean)
             If value Then
